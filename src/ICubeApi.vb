@@ -357,7 +357,7 @@ Public Class ICubeApi
     ''' A Declare without Unicode or Auto marshals String as ANSI. The same holds for every String
     ''' argument below.
     ''' </summary>
-    Declare Function ICubeSDK_GetName Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef Name As String) As Integer
+    Declare Function ICubeSDK_GetName Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal Name As String) As Integer
     Declare Function ICubeSDK_GetBrokenFrames Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef pnFrames As Integer) As Integer
     Declare Function ICubeSDK_GetGoodFrames Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef pnFrames As Integer) As Integer
     Declare Function ICubeSDK_GetSize Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef pnXRes As Integer, ByRef pnYRes As Integer) As Integer
@@ -370,9 +370,9 @@ Public Class ICubeApi
     ''' This is a Sub, so unlike the other calls it returns no IC_ result code. nType takes
     ''' DLL_VERSION or API_VERSION.
     ''' </summary>
-    Declare Sub ICubeSDK_GetVersion Lib "ICubeSDK" (ByVal nType As Integer, ByRef pVersion As String)
-    Declare Function ICubeSDK_GetFWVersion Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef pVersion As String) As Integer
-    Declare Function ICubeSDK_GetSerialNum Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef pVersion As String) As Integer
+    Declare Sub ICubeSDK_GetVersion Lib "ICubeSDK" (ByVal nType As Integer, ByVal pVersion As String)
+    Declare Function ICubeSDK_GetFWVersion Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal pVersion As String) As Integer
+    Declare Function ICubeSDK_GetSerialNum Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal pVersion As String) As Integer
     '===================================================================
     '  Exported Function Prototypes
     'set/get the resolution for the camera(no need camera be open)
@@ -392,9 +392,9 @@ Public Class ICubeApi
     Declare Function ICubeSDK_SetBinSkip Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal nParameter As Integer, ByVal nMode As Integer) As Integer
     Declare Function ICubeSDK_GetBinSkip Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef nParameter As Integer, ByVal nMode As Integer) As Integer
     Declare Function ICubeSDK_GetBinSkipList Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal nMode As Integer, ByRef pLength As Integer, ByVal pList() As Integer) As Integer
-    Declare Function ICubeSDK_SaveToFile Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef Name As String) As Integer
+    Declare Function ICubeSDK_SaveToFile Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal Name As String) As Integer
 
-    Declare Function ICubeSDK_SaveAvi Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef Name As String, ByVal nMode As Integer, ByVal nTimeInSecs As Integer) As Integer
+    Declare Function ICubeSDK_SaveAvi Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal Name As String, ByVal nMode As Integer, ByVal nTimeInSecs As Integer) As Integer
 
     'camera trigger return
     Declare Function ICubeSDK_SetTrigger Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal nMode As Integer) As Integer
