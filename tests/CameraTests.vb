@@ -2,7 +2,7 @@
 ''' Each test opens camera 0 of the stand-in and closes it again, so every test starts from the
 ''' defaults that Open restores.
 ''' </summary>
-Public Class CameraTests
+Partial Public Class CameraTests
     Implements IDisposable
 
     Public Sub New()
@@ -12,6 +12,7 @@ Public Class CameraTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ICubeSDK_Close(0)
+        ICubeSDK_SetResolution(0, New ROI_PROPERTY())
     End Sub
 
     <Fact>
