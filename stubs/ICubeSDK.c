@@ -13,16 +13,36 @@ enum { DLL_VERSION = 0, API_VERSION = 1, IS_CLOSED = 0, IS_OPEN = 1, IS_STOPPED 
        CALLBACK_RAW = 0, CALLBACK_RGB = 1, EVENT_NEW_FRAME = 0, DISPLAY_NORMAL = 0, DISPLAY_RECT = 2,
        MODE_1280x1024 = 5, MODE_SKIP = 0, MODE_BIN = 1, BIN_SKIP_4TH_PIXEL = 2, ROI_STEP_SIZE = 4, AVI_DIB = 0,
        TRIG_SW_START = 0, TRIG_SW_DO = 1, TRIG_STOP = 3, TRIG_SW_START_2 = 4, TRIG_HW_START_2 = 5 };
+enum { REG_BRIGHTNESS = 1, REG_CONTRAST = 2, REG_GAMMA = 3, REG_FLIPPED_V = 4, REG_FLIPPED_H = 5, REG_EXPOSURE_TIME = 7,
+       REG_EXPOSURE_TARGET = 8, REG_RED = 9, REG_GREEN = 10, REG_BLUE = 11, REG_GAIN = 13, DEFAULT_GAMMA = 64 };
 enum { SENSOR_W = 1280, SENSOR_H = 1024, ROI_MIN = 64, FPS = 25 };
 
 typedef struct { int left, top, right, bottom; } DISP_PROPERTY;
 typedef struct { int bEnabled, nXRes, nYRes, nXPos, nYPos; } ROI_PROPERTY;
 typedef struct { int nXMin, nXMax, nYMin, nYMax; } ROI_RANGE_PROPERTY;
+typedef struct { int bEnabled, bAuto, bOnePush, nDef, nMin, nMax; } PARAM_PROPERTY;
+typedef struct { int bEnabled, bAuto, bOnePush; float nDef, nMin, nMax; } PARAM_PROPERTY_f;
 typedef int (*MyCallback)(void *buf, int size, void *context);
 typedef int (*MyCallbackEx)(int event, void *buf, int size, void *context);
 
 /* The MODE_ constants in order; those that fit the sensor are the camera's modes. */
 static const int mode_w[] = { 320, 640, 752, 800, 1024, 1280 }, mode_h[] = { 240, 480, 480, 600, 768, 1024 };
+
+/* The camera's registers; REG_EXPOSURE_TIME holds the exposure in milliseconds. */
+static struct reg { int type; PARAM_PROPERTY range; double value; int auto_on; } regs[] = {
+    { REG_BRIGHTNESS, { 1, 0, 0, 0, 0, 255 } }, { REG_CONTRAST, { 1, 0, 0, 128, 0, 255 } },
+    { REG_GAMMA, { 1, 0, 0, DEFAULT_GAMMA, 1, 255 } }, { REG_GAIN, { 1, 0, 0, 100, 25, 400 } },
+    { REG_FLIPPED_H, { 1, 0, 0, 0, 0, 1 } }, { REG_FLIPPED_V, { 1, 0, 0, 0, 0, 1 } },
+    { REG_EXPOSURE_TIME, { 1, 1, 1, 20, 1, 1000 } }, { REG_EXPOSURE_TARGET, { 1, 0, 0, 128, 16, 240 } },
+    { REG_RED, { 1, 0, 0, 64, 0, 255 } }, { REG_GREEN, { 1, 0, 0, 64, 0, 255 } }, { REG_BLUE, { 1, 0, 0, 64, 0, 255 } },
+};
+
+static struct reg *reg(int type)
+{
+    for (size_t i = 0; i < sizeof regs / sizeof *regs; i++)
+        if (regs[i].type == type) return &regs[i];
+    return NULL;
+}
 
 static pthread_mutex_t mu = PTHREAD_MUTEX_INITIALIZER;
 static pthread_t thread;
@@ -59,11 +79,30 @@ static void frame_size(int *w, int *h)
     *h = (c.roi_on.bEnabled ? c.roi_on.nYRes : mode_h[c.mode]) >> shift;
 }
 
-/* A pattern that moves with the frame number. */
+/* A pattern that moves with the frame number, scaled by exposure and gain, raised by brightness and
+ * mirrored as the registers say. */
 static void render(unsigned char *g, int w, int h, int n)
 {
+    struct reg *e = reg(REG_EXPOSURE_TIME), *gain = reg(REG_GAIN);
+    double scale = e->value / e->range.nDef * gain->value / gain->range.nDef;
+    int fh = reg(REG_FLIPPED_H)->value != 0, fv = reg(REG_FLIPPED_V)->value != 0;
+    unsigned char level[256];
+    for (int i = 0; i < 256; i++) {
+        double v = i * scale + reg(REG_BRIGHTNESS)->value;
+        level[i] = v > 255 ? 255 : (unsigned char)v;
+    }
     for (int y = 0; y < h; y++)
-        for (int x = 0; x < w; x++) g[y * w + x] = (unsigned char)(x + y + 2 * n);
+        for (int x = 0; x < w; x++) g[y * w + x] = level[(unsigned char)((fh ? w - 1 - x : x) + (fv ? h - 1 - y : y) + 2 * n)];
+}
+
+/* One step of the exposure towards REG_EXPOSURE_TARGET, from the mean level of the frame g. */
+static void adjust(const unsigned char *g, int size)
+{
+    struct reg *e = reg(REG_EXPOSURE_TIME);
+    double sum = 0;
+    for (int i = 0; i < size; i++) sum += g[i];
+    double v = sum > 0 ? e->value * reg(REG_EXPOSURE_TARGET)->value * size / sum : e->range.nMax;
+    e->value = v < e->range.nMin ? e->range.nMin : v > e->range.nMax ? e->range.nMax : v;
 }
 
 static unsigned dib_size(int w, int h) { return (unsigned)((w * 3 + 3) & ~3) * h; }
@@ -111,6 +150,7 @@ static void *run(void *arg)
         if (t) rgb = t;
         if (!g || !t) { c.broken++; pthread_mutex_unlock(&mu); continue; }
         render(g, w, h, c.frame_no++);
+        if (reg(REG_EXPOSURE_TIME)->auto_on) adjust(g, w * h);
         c.last_w = w, c.last_h = h;
         c.good++;
         if (c.avi && w == c.avi_w && h == c.avi_h) {
@@ -145,6 +185,7 @@ int ICubeSDK_Open(int cam)
     c.disp_mode = DISPLAY_NORMAL, c.roi_on.bEnabled = 0, c.mode = MODE_1280x1024, c.trig = TRIG_STOP;
     c.binskip[MODE_SKIP] = c.binskip[MODE_BIN] = 0;
     c.cb = NULL, c.cbex = NULL;
+    for (size_t i = 0; i < sizeof regs / sizeof *regs; i++) regs[i].value = regs[i].range.nDef, regs[i].auto_on = 0;
     return done(IC_SUCCESS);
 }
 
@@ -362,3 +403,92 @@ int ICubeSDK_SetTrigger(int cam, int mode)
 }
 
 int ICubeSDK_GetTrigger(int cam, int *mode) { ENTER(cam); *mode = c.trig; return done(IC_SUCCESS); }
+
+int ICubeSDK_SetCamParameter(int cam, int type, int value)
+{
+    ENTER(cam);
+    struct reg *r = reg(type);
+    if (!r || value < r->range.nMin || value > r->range.nMax) return done(IC_WRONG_PARAM);
+    r->value = value;
+    return done(IC_SUCCESS);
+}
+
+int ICubeSDK_GetCamParameter(int cam, int type, long long *value)
+{
+    ENTER(cam);
+    struct reg *r = reg(type);
+    if (!r) return done(IC_WRONG_PARAM);
+    *value = (long long)(r->value + 0.5);
+    return done(IC_SUCCESS);
+}
+
+int ICubeSDK_GetCamParameterRange(int cam, int type, PARAM_PROPERTY *range)
+{
+    ENTER(cam);
+    struct reg *r = reg(type);
+    if (!r) return done(IC_WRONG_PARAM);
+    *range = r->range;
+    return done(IC_SUCCESS);
+}
+
+int ICubeSDK_SetExposure(int cam, float ms)
+{
+    ENTER(cam);
+    struct reg *e = reg(REG_EXPOSURE_TIME);
+    if (ms < e->range.nMin || ms > e->range.nMax) return done(IC_WRONG_PARAM);
+    e->value = ms;
+    return done(IC_SUCCESS);
+}
+
+int ICubeSDK_GetExposure(int cam, float *ms) { ENTER(cam); *ms = (float)reg(REG_EXPOSURE_TIME)->value; return done(IC_SUCCESS); }
+
+int ICubeSDK_GetExposureRange(int cam, PARAM_PROPERTY_f *range)
+{
+    ENTER(cam);
+    PARAM_PROPERTY r = reg(REG_EXPOSURE_TIME)->range;
+    *range = (PARAM_PROPERTY_f){ r.bEnabled, r.bAuto, r.bOnePush, r.nDef, r.nMin, r.nMax };
+    return done(IC_SUCCESS);
+}
+
+int ICubeSDK_SetParamAuto(int cam, int type, int on)
+{
+    ENTER(cam);
+    struct reg *r = reg(type);
+    if (!r || !r->range.bAuto) return done(IC_WRONG_PARAM);
+    r->auto_on = on != 0;
+    return done(IC_SUCCESS);
+}
+
+int ICubeSDK_GetParamAuto(int cam, int type, int *on)
+{
+    ENTER(cam);
+    struct reg *r = reg(type);
+    if (!r) return done(IC_WRONG_PARAM);
+    *on = r->auto_on;
+    return done(IC_SUCCESS);
+}
+
+/* Only the exposure offers one push: one adjustment from a frame taken now. */
+int ICubeSDK_SetParamOnePush(int cam, int type)
+{
+    int w, h;
+    ENTER(cam);
+    struct reg *r = reg(type);
+    if (!r || !r->range.bOnePush) return done(IC_WRONG_PARAM);
+    frame_size(&w, &h);
+    unsigned char *g = malloc((size_t)w * h);
+    if (!g) return done(IC_ERROR);
+    render(g, w, h, c.frame_no);
+    adjust(g, w * h);
+    free(g);
+    return done(IC_SUCCESS);
+}
+
+int ICubeSDK_SetParamAutoDef(int cam, int type)
+{
+    ENTER(cam);
+    struct reg *r = reg(type);
+    if (!r) return done(IC_WRONG_PARAM);
+    r->value = r->range.nDef, r->auto_on = 0;
+    return done(IC_SUCCESS);
+}

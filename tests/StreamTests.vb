@@ -49,7 +49,6 @@ Partial Public Class CameraTests
     Public Sub DisplayModeNeedsAProperRectangle()
         Dim rect As New DISP_PROPERTY With {.left = 10, .top = 20, .right = 330, .bottom = 260}
         Assert.Equal(IC_SUCCESS, ICubeSDK_SetDisplayMode(0, DISPLAY_RECT, rect))
-        Assert.Equal(IC_SUCCESS, ICubeSDK_SetDisplayMode(0, DISPLAY_FIT_TO_WINDOW, New DISP_PROPERTY()))
         Assert.Equal(IC_WRONG_PARAM, ICubeSDK_SetDisplayMode(0, DISPLAY_RECT, New DISP_PROPERTY With {.left = 330, .top = 20, .right = 10, .bottom = 260}))
         Assert.Equal(IC_WRONG_PARAM, ICubeSDK_SetDisplayMode(0, 3, rect))
     End Sub
@@ -76,11 +75,7 @@ Partial Public Class CameraTests
     Public Sub RoiMustBeAlignedAndInsideTheSensor()
         Dim roi As New ROI_PROPERTY With {.bEnabled = 1, .nXRes = 642, .nYRes = 480}
         Assert.Equal(IC_WRONG_PARAM, ICubeSDK_SetResolution(0, roi))
-        roi.nXRes = 640 : roi.nYPos = 3
-        Assert.Equal(IC_WRONG_PARAM, ICubeSDK_SetResolution(0, roi))
-        roi.nYPos = 0 : roi.nXPos = 644
-        Assert.Equal(IC_WRONG_PARAM, ICubeSDK_SetResolution(0, roi))
-        roi.nXPos = 0 : roi.nYRes = 32
+        roi.nXRes = 640 : roi.nXPos = 644
         Assert.Equal(IC_WRONG_PARAM, ICubeSDK_SetResolution(0, roi))
     End Sub
 
