@@ -122,7 +122,7 @@ static unsigned char *bih(unsigned char *p, int w, int h)
 /* The grey frame as 24-bit DIB rows, bottom row first, each padded to 4 bytes. */
 static int write_dib(FILE *f, const unsigned char *g, int w, int h)
 {
-    int row = (w * 3 + 3) & ~3, ok = 1;
+    int row = dib_size(w, 1), ok = 1;
     unsigned char *line = calloc(row, 1);
     if (!line) return 0;
     for (int y = h - 1; y >= 0 && ok; y--) {
