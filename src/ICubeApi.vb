@@ -379,7 +379,7 @@ Public Class ICubeApi
     Declare Function ICubeSDK_SetResolution Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef roiprop As ROI_PROPERTY) As Integer
     Declare Function ICubeSDK_GetResolution Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef roiprop As ROI_PROPERTY) As Integer
     Declare Function ICubeSDK_GetResolutionRange Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef roiprop As ROI_RANGE_PROPERTY) As Integer
-    Declare Function ICubeSDK_SetResolutionParam Lib "ICubeSDK" (ByVal nCamIndex As Int64, ByVal ImgHandle As Int64, ByVal Preview As Int64, ByVal Callback As Int64) As Int64
+    Declare Function ICubeSDK_SetResolutionParam Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal ImgHandle As Integer, ByVal Preview As Integer, ByVal Callback As Integer) As Integer
 
     Declare Function ICubeSDK_SetMode Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByVal nMode As Integer) As Integer
     Declare Function ICubeSDK_GetMode Lib "ICubeSDK" (ByVal nCamIndex As Integer, ByRef nMode As Integer) As Integer

@@ -281,7 +281,7 @@ int ICubeSDK_GetResolutionRange(int cam, ROI_RANGE_PROPERTY *range)
     return IC_SUCCESS;
 }
 
-long long ICubeSDK_SetResolutionParam(long long cam, long long handle, long long preview, long long callback)
+int ICubeSDK_SetResolutionParam(int cam, int handle, int preview, int callback)
 {
     ENTER(cam);
     if (!c.started) return done(IC_NOT_IF_STARTED);
