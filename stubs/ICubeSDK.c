@@ -48,7 +48,7 @@ static pthread_mutex_t mu = PTHREAD_MUTEX_INITIALIZER;
 static pthread_t thread;
 static struct {
     int inited, open, started;
-    long long handle, preview, callback;     /* kept from Start; nothing is drawn */
+    int handle, preview, callback;           /* kept from Start; nothing is drawn */
     int disp_mode; DISP_PROPERTY disp;
     ROI_PROPERTY roi, roi_on;                 /* the ROI kept, and the one in force since Start */
     int mode, binskip[2], trig, pending;
